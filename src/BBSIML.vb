@@ -292,8 +292,10 @@ Public Class BBSIML
                 ' After login, remote traffic uses Compression and DeCompression, not the
                 ' Encryption used for the login line.
                 lMessage = Me.lCommunication.DeCompression(Me.lRemoteReadStream.ReadLine)
-                ' In VB a String compared with Nothing is treated as "", so both Nothing and empty
-                ' lines are skipped.
+                ' ReadLine gives Nothing once the remote has closed its side. Closing the socket
+                ' makes the next read throw into the Catch below, which sees it disconnected.
+                If (lMessage Is Nothing) Then lTCPClientRemote.Client.Close()
+                ' In VB a String compared with Nothing is treated as "", so empty lines are skipped.
                 If (lMessage <> Nothing) Then
                     'Adding Message into ArraList
                     gMessageList.Add(lMessage)
