@@ -1,6 +1,5 @@
 ' Stand-in for the outside BSEEncryption library, which no registry serves: only what BBSIML
 ' calls, the provider enum and the constructor that sets up the provider it names.
-Imports System.Security.Cryptography
 
 Public Class SymmCrypto
     Public Enum SymmProvEnum
