@@ -455,9 +455,6 @@ Public Class BBSIML
                     'Set the loop value True for Sending opertation
                     lLoop = True
 
-                    Dim lThreadUpdate As New System.Threading.Thread(AddressOf SendToCTCLInLoop)
-                    lThreadUpdate.Start()
-
                     ' Reset for every client because ReceiveFromLocal clears it when a client
                     ' leaves.
                     lStopLocal = True
@@ -472,6 +469,11 @@ Public Class BBSIML
                     ' Next's upper bound is exclusive, giving 1000 to 1999. It is always 4 digits
                     ' and is drawn again for each CTCL client.
                     Me.lNetWorkID = lRandom.Next(1000, 2000).ToString()
+
+                    ' The sender starts once the write stream is set, as queued remote lines are
+                    ' sent at once.
+                    Dim lThreadUpdate As New System.Threading.Thread(AddressOf SendToCTCLInLoop)
+                    lThreadUpdate.Start()
 
                     'Start Reading Operation
                     ReceiveFromLocal()
