@@ -17,7 +17,6 @@ Public Class JobTests
         Using lRun As New Run("N"), lRemote = lRun.AcceptRemote()
             Dim lLogin As String = lRemote.Reader.ReadLine()
             Assert.Equal("1900      M001      LOGIN01                  BBS01                         N1.01 ", lLogin)
-            Assert.Equal(81, lLogin.Length)
             lRemote.Writer.WriteLine("1901Login Accepted")
             Using lCtcl = lRun.ConnectCtcl()
                 lCtcl.Writer.WriteLine("BUY X")
