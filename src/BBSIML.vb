@@ -136,10 +136,11 @@ Public Class BBSIML
                 'Creating new Stream Writer Object
                 lRemoteWriteStream = New StreamWriter(lNetworkStreamRemote)
 
-                ' A rejected login returns False, so neither the CTCL listener nor the remote
-                ' reader is started. The login reply is read here, before the reader thread
-                ' exists, so that thread cannot consume it.
+                ' A rejected or failed login returns False, so the remote connection is closed and
+                ' neither the CTCL listener nor the remote reader is started. The login reply is
+                ' read here, before the reader thread exists, so that thread cannot consume it.
                 If (ValidateIMLSettings() = False) Then
+                    lTCPClientRemote.Close()
                     Exit Sub
                 End If
 
@@ -179,6 +180,7 @@ Public Class BBSIML
                 lRemoteWriteStream = New StreamWriter(lNetworkStreamRemote)
 
                 If (ValidateIMLSettings() = False) Then
+                    lTCPClientRemote.Close()
                     Exit Sub
                 End If
 
@@ -269,7 +271,9 @@ Public Class BBSIML
                 Return False
             End If
         Catch ex As Exception
+            ' No reply, or one too short for the status code, is a failed login.
             FileWrite(lERROR, ex.Message.ToString, 0)
+            Return False
         End Try
         Return True
 

@@ -26,13 +26,15 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub LoginRejected_OpensNoListener()
-        Using lRun As New Run("N"), lRemote = lRun.AcceptRemote()
-            lRemote.Reader.ReadLine()
-            lRemote.Writer.WriteLine("1905Invalid Member")
-            Thread.Sleep(2000)
-            Assert.True(lRun.CtclRefused())
-        End Using
+    Public Sub LoginRejectedOrCutShort_ClosesRemote_OpensNoListener()
+        For Each lReply In {"1905Invalid Member", "19"}
+            Using lRun As New Run("N"), lRemote = lRun.AcceptRemote()
+                lRemote.Reader.ReadLine()
+                lRemote.Writer.WriteLine(lReply)
+                Assert.Null(lRemote.Reader.ReadLine())
+                Assert.True(lRun.CtclRefused(), lReply)
+            End Using
+        Next
     End Sub
 
     <Fact>
