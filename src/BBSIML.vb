@@ -70,7 +70,7 @@ Public Class BBSIML
 
     Private counter As Integer
 
-    Public gMessageList As New ArrayList       'Array List for Storing Messages
+    Public gMessageList As ArrayList = ArrayList.Synchronized(New ArrayList) 'Array List for Storing Messages, shared by the reader and sender threads
 
     ''' <summary>
     ''' Ends SendToCTCLInLoop when False. StartListener sets it True again for each new CTCL client.
@@ -439,6 +439,7 @@ Public Class BBSIML
     ''' </summary>
     Private Sub StartListener()
         Dim lIpEndPoint As System.Net.IPEndPoint
+        Dim lThreadUpdate As System.Threading.Thread = Nothing
         Try
             lBBSIMLIP = lFile.ReadParameters("BBSIMLIP")
             lBBSIMLPORT = lFile.ReadParameters("BBSIMLPORT")
@@ -452,6 +453,8 @@ Public Class BBSIML
 
             While (Me.lConnected = True)
                 Try
+                    ' The last client's sender ends before the next client sets lLoop True again.
+                    If (lThreadUpdate IsNot Nothing) Then lThreadUpdate.Join()
 
                     'Accept Connection From Local Machine 'Its WaiTing State
                     lTCPClientLocal = Me.lTCPCListner.AcceptSocket()
@@ -476,7 +479,7 @@ Public Class BBSIML
 
                     ' The sender starts once the write stream is set, as queued remote lines are
                     ' sent at once.
-                    Dim lThreadUpdate As New System.Threading.Thread(AddressOf SendToCTCLInLoop)
+                    lThreadUpdate = New System.Threading.Thread(AddressOf SendToCTCLInLoop)
                     lThreadUpdate.Start()
 
                     'Start Reading Operation

@@ -66,9 +66,22 @@ Public Class JobTests
                 lSecond.Writer.WriteLine("")
                 Assert.Null(lSecond.Reader.ReadLine())
             End Using
+            Dim lFourth As Peer
             Using lThird = lRun.ConnectCtcl()
                 lThird.Writer.WriteLine("THREE")
                 Assert.Matches("^THREE" & NetworkIdAndVersion, lRemote.Reader.ReadLine())
+                lFourth = lRun.ConnectCtcl()
+            End Using
+            ' The fourth client, waiting to be accepted as the third leaves, gets each line once.
+            Using lFourth
+                lFourth.Writer.WriteLine("FOUR")
+                lRemote.Reader.ReadLine()
+                For lLine = 1 To 5000
+                    lRemote.Writer.WriteLine("R" & lLine)
+                Next
+                For lLine = 1 To 5000
+                    Assert.Equal("R" & lLine, lFourth.Reader.ReadLine())
+                Next
             End Using
         End Using
     End Sub
