@@ -87,16 +87,16 @@ Public Class BBSIML
         Me.Location = New Point(0, 0)
 
         'Creating File Name of Error File  
-        lErrorFile = "ErrorFile" + Date.Today.Day.ToString + Date.Today.Month.ToString + Date.Today.Year.ToString
+        lErrorFile = "ErrorFile" + Date.Today.ToString("ddMMyyyy")
         'Creating File Name of Sending Messages to Remote File
 
-        lRemoteSendFile = "ToRemoteSendFile" + Date.Today.Day.ToString + Date.Today.Month.ToString + Date.Today.Year.ToString
+        lRemoteSendFile = "ToRemoteSendFile" + Date.Today.ToString("ddMMyyyy")
         'Creating File Name of Receiveing File from Remote Machine
-        lRemoteReceiveFile = "FromRemoteReceiveFile" + Date.Today.Day.ToString + Date.Today.Month.ToString + Date.Today.Year.ToString
+        lRemoteReceiveFile = "FromRemoteReceiveFile" + Date.Today.ToString("ddMMyyyy")
         'Creating File Name for Sending Messages to CTCL
-        lCTCLSendFile = "ToCTCLSendFile" + Date.Today.Day.ToString + Date.Today.Month.ToString + Date.Today.Year.ToString
+        lCTCLSendFile = "ToCTCLSendFile" + Date.Today.ToString("ddMMyyyy")
         'Creating File Name for Receiving Messages from CTCL
-        lCTCLReceiveFile = "FromCTCLReceiveFile" + Date.Today.Day.ToString + Date.Today.Month.ToString + Date.Today.Year.ToString
+        lCTCLReceiveFile = "FromCTCLReceiveFile" + Date.Today.ToString("ddMMyyyy")
 
         ' Any value other than "Y" (in any case) starts with both logs off. The checkboxes are
         ' read on every FileWrite, so toggling them takes effect at once.
@@ -654,9 +654,8 @@ Public Class BBSIML
     End Sub
 
     ''' <summary>
-    ''' File names were fixed in Form1_Load from day, month and year without zero padding. Day 1 of
-    ''' month 12 and day 11 of month 2 give the same name, and a run past midnight keeps the load
-    ''' day's files.
+    ''' File names were fixed in Form1_Load from the two-digit day and month and the year, so a run
+    ''' past midnight keeps the load day's files.
     ''' </summary>
     Public Sub UPDATE_MESSLOG(ByVal lMess As String, ByVal lFileType As Integer)
 

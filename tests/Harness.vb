@@ -6,7 +6,7 @@ Friend Class Run
     Implements IDisposable
 
     Private Shared ReadOnly Output As String = Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "../../../../src/bin/Debug/net48"))
-    Public Shared ReadOnly Today As String = Date.Today.Day.ToString + Date.Today.Month.ToString + Date.Today.Year.ToString
+    Public Shared ReadOnly Today As String = Date.Today.ToString("ddMMyyyy")
     Public ReadOnly Folder As String = Directory.CreateTempSubdirectory("bbsiml").FullName
     Public ReadOnly Remote As New TcpListener(IPAddress.Loopback, 0)
     Public ReadOnly CtclPort As Integer = FreePort()
