@@ -156,7 +156,7 @@ Public Class BBSIML
         Catch ex As SocketException
             UpdateStatusMess("Connectivity Is Not Available For Remote" + Chr(13) + Chr(10) + "Server, Check the Connectivity And Restart IML", "2")
             UpdateCTCLStatusMess("Connectivity For CTCL Will Be Not Available " + Chr(13) + Chr(10) + "Due To Unavailability Of Remote Server", "2")
-            FileWrite(lERROR, ex.Message.ToString, 0)
+            FileWrite(lERROR, ex.Message, 0)
             lConnected = False
         End Try
     End Sub
@@ -272,7 +272,7 @@ Public Class BBSIML
             End If
         Catch ex As Exception
             ' No reply, or one too short for the status code, is a failed login.
-            FileWrite(lERROR, ex.Message.ToString, 0)
+            FileWrite(lERROR, ex.Message, 0)
             Return False
         End Try
         Return True
@@ -501,7 +501,7 @@ Public Class BBSIML
 
 
         Catch ex As Exception
-            FileWrite(lERROR, ex.Message.ToString, 0)
+            FileWrite(lERROR, ex.Message, 0)
 
         End Try
 
@@ -596,7 +596,7 @@ Public Class BBSIML
 
             End Try
 
-            FileWrite(lERROR, "10:-" + ex.Message.ToString, 0)
+            FileWrite(lERROR, "10:-" + ex.Message, 0)
 
         End Try
     End Sub
@@ -606,8 +606,6 @@ Public Class BBSIML
     ''' + "X" with ID "1234" gives "AB1234 1.01 ". InStr is 1-based, hence the -1.
     ''' </summary>
     Private Sub PushData(ByVal pClientData As String)
-        Dim i As Integer
-        Dim lMessage As String = ""
         Dim lSendString As String
         If (InStr(pClientData, Chr(13) + Chr(10)) > 0) Then
             lSendString = pClientData.Substring(0, InStr(pClientData, Chr(13) + Chr(10)) - 1)
@@ -616,7 +614,6 @@ Public Class BBSIML
         End If
 
         lSendString = lSendString + lNetWorkID.PadRight(5, " "c) + "1.01 "
-        i = 0
 
         lRemoteWriteStream.WriteLine(lCommunication.Compression(lSendString))
         lRemoteWriteStream.Flush()
@@ -643,13 +640,13 @@ Public Class BBSIML
         If (Len(lbl_cnt.Text) > 0) Then
             lbl_cnt.Text = CStr(Integer.Parse(lbl_cnt.Text) + 1)
         Else
-            lbl_cnt.Text = CStr(1)
+            lbl_cnt.Text = "1"
         End If
     End Sub
 
     Public Sub UPDATE_ERRORLOG(ByVal lErrorMessage As String)
         ' The timestamp is joined to the message with no separator.
-        lFile.WriteInFile(lErrorFile, CStr(Date.Now) + lErrorMessage.ToString)
+        lFile.WriteInFile(lErrorFile, CStr(Date.Now) + lErrorMessage)
 
     End Sub
 
@@ -660,13 +657,13 @@ Public Class BBSIML
     Public Sub UPDATE_MESSLOG(ByVal lMess As String, ByVal lFileType As Integer)
 
         If (lFileType = 1) Then
-            lFile.WriteInFile(lCTCLReceiveFile, lMess.ToString)
+            lFile.WriteInFile(lCTCLReceiveFile, lMess)
         ElseIf (lFileType = 2) Then
-            lFile.WriteInFile(lRemoteSendFile, lMess.ToString)
+            lFile.WriteInFile(lRemoteSendFile, lMess)
         ElseIf (lFileType = 3) Then
-            lFile.WriteInFile(lRemoteReceiveFile, lMess.ToString)
+            lFile.WriteInFile(lRemoteReceiveFile, lMess)
         ElseIf (lFileType = 4) Then
-            lFile.WriteInFile(lCTCLSendFile, lMess.ToString)
+            lFile.WriteInFile(lCTCLSendFile, lMess)
         End If
 
     End Sub
