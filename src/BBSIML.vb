@@ -154,8 +154,8 @@ Public Class BBSIML
                 FileWrite(lERROR, "Unable to Connect Remote Machine", 0)
             End If
         Catch ex As SocketException
-            UpdateStatusMess("Connectivity Is Not Available For Remote" + Chr(13) + Chr(10) + "Server, Check the Connectivity And Restart IML", "2")
-            UpdateCTCLStatusMess("Connectivity For CTCL Will Be Not Available " + Chr(13) + Chr(10) + "Due To Unavailability Of Remote Server", "2")
+            UpdateStatusMess("Connectivity Is Not Available For Remote" + vbCrLf + "Server, Check the Connectivity And Restart IML", "2")
+            UpdateCTCLStatusMess("Connectivity For CTCL Will Be Not Available " + vbCrLf + "Due To Unavailability Of Remote Server", "2")
             FileWrite(lERROR, ex.Message, 0)
             lConnected = False
         End Try
@@ -267,7 +267,7 @@ Public Class BBSIML
                 UpdateStatusMess(lRemoteSuccessCode.Substring(4, lRemoteSuccessCode.Length - 4), "1")
             Else
                 UpdateStatusMess(lRemoteSuccessCode.Substring(4, lRemoteSuccessCode.Length - 4), "2")
-                UpdateCTCLStatusMess("Connectivity For CTCL Will Be Not Available " + Chr(13) + Chr(10) + "Due To Unavailability Of Remote Server", "2")
+                UpdateCTCLStatusMess("Connectivity For CTCL Will Be Not Available " + vbCrLf + "Due To Unavailability Of Remote Server", "2")
                 Return False
             End If
         Catch ex As Exception
@@ -320,7 +320,7 @@ Public Class BBSIML
                     ' then clears lConnected, so no further CTCL client is accepted.
                     If (lTCPClientRemote.Connected = False) Then
                         lTCPCListner.Stop()
-                        UpdateStatusMess("Disconnected from Remote Machine" + Chr(13) + Chr(10) + "Check the Connectivity And Restart IML", "2")
+                        UpdateStatusMess("Disconnected from Remote Machine" + vbCrLf + "Check the Connectivity And Restart IML", "2")
                         lStatus = False
                     End If
 
@@ -349,7 +349,7 @@ Public Class BBSIML
                 Catch ex2 As System.NullReferenceException
                     'When this Acure it will stop the listner process
                     lTCPCListner.Stop()
-                    UpdateCTCLStatusMess("Connectivity For CTCL Will Be Not Available " + Chr(13) + Chr(10) + "Due To Unavailability Of Remote Server", "2")
+                    UpdateCTCLStatusMess("Connectivity For CTCL Will Be Not Available " + vbCrLf + "Due To Unavailability Of Remote Server", "2")
                     FileWrite(lERROR, "02:-" + ex.ToString, 0)
                     lStatus = False
                 End Try
@@ -395,7 +395,7 @@ Public Class BBSIML
                     ' checked here.
                     If (lTCPClientRemote.Connected = False) Then
                         lTCPCListner.Stop()
-                        UpdateStatusMess("Disconnected from Remote Machine" + Chr(13) + Chr(10) + "Check the Connectivity And Restart IML", "2")
+                        UpdateStatusMess("Disconnected from Remote Machine" + vbCrLf + "Check the Connectivity And Restart IML", "2")
                         lStatus = False
 
                     End If
@@ -422,7 +422,7 @@ Public Class BBSIML
                 Catch ex2 As System.NullReferenceException
                     'When this Acure it will stop the listner process
                     lTCPCListner.Stop()
-                    UpdateCTCLStatusMess("Connectivity For CTCL Will Be Not Available " + Chr(13) + Chr(10) + "Due To Unavailability Of Remote Server", "2")
+                    UpdateCTCLStatusMess("Connectivity For CTCL Will Be Not Available " + vbCrLf + "Due To Unavailability Of Remote Server", "2")
 
                     FileWrite(lERROR, "22:-" + ex.ToString, 0)
 
@@ -607,8 +607,8 @@ Public Class BBSIML
     ''' </summary>
     Private Sub PushData(ByVal pClientData As String)
         Dim lSendString As String
-        If (InStr(pClientData, Chr(13) + Chr(10)) > 0) Then
-            lSendString = pClientData.Substring(0, InStr(pClientData, Chr(13) + Chr(10)) - 1)
+        If (InStr(pClientData, vbCrLf) > 0) Then
+            lSendString = pClientData.Substring(0, InStr(pClientData, vbCrLf) - 1)
         Else
             lSendString = pClientData
         End If

@@ -21,7 +21,7 @@ Public Class File
         Dim lOptionValue As String = ""
         Dim lReadData As String
         Try
-            lFFile = New StreamReader(Application.StartupPath + "/Settings.ini")
+            lFFile = New StreamReader(Application.StartupPath + "/" + FILE_PARAMETERS)
             lReadData = lFFile.ReadLine
             While Not lReadData Is Nothing
                 lOption = lReadData.Split("="c)
