@@ -20,8 +20,8 @@ Public Class BBSIML
     Private lThreadProcess As Thread            'Thread for Accepting Socket
     Private lRemoteThreadProcess As Thread       'Thread for ReadMsg From MainFrame
     Private lConnected As Boolean = True         'Check connection
-    Private lStopLocal As Boolean = False        'Check the Message Come From the ClientA
-    Private lStopRemote As Boolean = False       'Check the Message Come From the client B
+    Private lReadLocal As Boolean = False        'Check the Message Come From the ClientA
+    Private lReadRemote As Boolean = False       'Check the Message Come From the client B
     Private lLocalWriteStream As StreamWriter    'StreamWriter for Sending Data On Client Socket
     Private lLocalReadStream As StreamReader     'StreamReader for Reading Data From Client Socket
     Private lRemoteWriteStream As StreamWriter   'StreamWriter for Sending Data On Remote Socket
@@ -128,7 +128,7 @@ Public Class BBSIML
 
             If (lTCPClientRemote.Connected = True) Then
 
-                lStopRemote = True
+                lReadRemote = True
                 lNetworkStreamRemote = lTCPClientRemote.GetStream()
 
                 'Creating new Stream Reader Object
@@ -170,7 +170,7 @@ Public Class BBSIML
             lTCPClientRemote.Connect(lServerIp, CInt(lServerPort))
             If (lTCPClientRemote.Connected = True) Then
                 lConnected = True
-                lStopRemote = True
+                lReadRemote = True
                 lNetworkStreamRemote = lTCPClientRemote.GetStream()
 
 
@@ -290,7 +290,7 @@ Public Class BBSIML
         lStatus = True
 
 
-        While (lStopRemote)
+        While (lReadRemote)
             Try
                 lStatus = True
                 ' After login, remote traffic uses Compression and DeCompression, not the
@@ -464,7 +464,7 @@ Public Class BBSIML
 
                     ' Reset for every client because ReceiveFromLocal clears it when a client
                     ' leaves.
-                    lStopLocal = True
+                    lReadLocal = True
                     lNetworkStreamLocal = New NetworkStream(lTCPClientLocal)
 
                     Me.lLocalReadStream = New StreamReader(Me.lNetworkStreamLocal)
@@ -508,10 +508,10 @@ Public Class BBSIML
     End Sub
 
     ''' <summary>
-    ''' Lines from CTCL are dropped unless lStopRemote was set by a successful remote connect.
+    ''' Lines from CTCL are dropped unless lReadRemote was set by a successful remote connect.
     ''' </summary>
     Private Sub ProcessSendMessageForRemote(ByVal pClientData As Object)
-        If (lStopRemote = True) Then
+        If (lReadRemote = True) Then
             PushData(CStr(pClientData))
         End If
     End Sub
@@ -526,7 +526,7 @@ Public Class BBSIML
             Dim lReadMessageString As String = ""
 
             'Reading Operation -- Untill Lost connection Or Connection Close By ClientA
-            While lConnected And lStopLocal
+            While lConnected And lReadLocal
 
                 'Reading Error (Nothing) at the end of data ,whenever ClientA closed the connection
                 lReadMessageString = Me.lLocalReadStream.ReadLine()
@@ -541,7 +541,7 @@ Public Class BBSIML
                 Else
 
                     'When ClientA closed the connection loop will stop
-                    lStopLocal = False
+                    lReadLocal = False
 
                     Try
 
@@ -573,7 +573,7 @@ Public Class BBSIML
         Catch ex As Exception
 
             'Stop the loop for Receive Operation
-            lStopLocal = False
+            lReadLocal = False
 
             Try
                 If (lTCPClientLocal.Connected = True) Then
