@@ -110,8 +110,8 @@ Public Class BBSIML
 
         ' Connecting runs off the UI thread so Load is not blocked by Connect or the login reply.
         ' Status text reaches the labels through Invoke.
-        Dim lThreadConneect As New Threading.Thread(AddressOf RemoteConnect)
-        lThreadConneect.Start()
+        Dim lThreadConnect As New Threading.Thread(AddressOf RemoteConnect)
+        lThreadConnect.Start()
 
         NotifyIcon1.Visible = False
 
@@ -147,7 +147,7 @@ Public Class BBSIML
                 Dim lThreadListener As New Threading.Thread(AddressOf StartListener)
                 lThreadListener.Start()
 
-                Dim lThreadRemote As New Threading.Thread(AddressOf ProcessReceiveMessageFormRemote)
+                Dim lThreadRemote As New Threading.Thread(AddressOf ProcessReceiveMessageFromRemote)
                 lThreadRemote.Start()
             Else
                 UpdateStatusMess("Unable to Connect Remote Machine", "2")
@@ -188,7 +188,7 @@ Public Class BBSIML
                 lThreadListener.Start()
 
 
-                Dim lThreadRemote As New Threading.Thread(AddressOf ProcessReceiveMessageFormRemote)
+                Dim lThreadRemote As New Threading.Thread(AddressOf ProcessReceiveMessageFromRemote)
                 lThreadRemote.Start()
                 lRemoteWriteStream.Flush()
                 UpdateStatusMess("Connected to Remote Machine", "1")
@@ -283,7 +283,7 @@ Public Class BBSIML
     ''' Reads remote lines, queues them for the CTCL sender and counts them. The loop ends only
     ''' through Exit Sub once lStatus is False.
     ''' </summary>
-    Private Sub ProcessReceiveMessageFormRemote()
+    Private Sub ProcessReceiveMessageFromRemote()
 
         Dim lMessage As String = ""
 
